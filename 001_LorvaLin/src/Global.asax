@@ -1,0 +1,1 @@
+<%@ Application Inherits="LorvaLin.Global" Language="C#" %>

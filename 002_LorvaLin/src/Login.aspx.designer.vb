@@ -1,0 +1,16 @@
+Option Strict On
+Option Explicit On
+
+
+Partial Public Class Login
+
+    Protected WithEvents Form1 As Global.System.Web.UI.HtmlControls.HtmlForm
+
+    Protected WithEvents txtUserName As Global.System.Web.UI.WebControls.TextBox
+
+    Protected WithEvents txtPassword As Global.System.Web.UI.WebControls.TextBox
+
+    Protected WithEvents btnLogin As Global.System.Web.UI.WebControls.Button
+
+    Protected WithEvents lblMessage As Global.System.Web.UI.WebControls.Label
+End Class
