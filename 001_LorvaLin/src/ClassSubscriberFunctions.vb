@@ -112,7 +112,7 @@ Public Class ClassSubscriberFunctions
     End Function
 
     Public Shared Function Check_Exists_GetSubscriberInfo(ByVal Key_City As String, ByVal Key_CS As String, ByVal Key_Sub As String, ByVal glbConnection As String) As Boolean
-        Dim fRet As Boolean = True
+        Dim fRet As Boolean = GetReceiverInfo7810PC(Key_City, Key_CS, Key_Sub, glbConnection, False, Nothing) IsNot Nothing
         Return fRet
 
     End Function
