@@ -1,4 +1,4 @@
-Partial Class UserLogout
+Public Class UserLogout
     Inherits System.Web.UI.Page
 
     ''' <summary>
