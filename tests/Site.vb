@@ -115,10 +115,11 @@ Public Class Browser
         If value Is Nothing Then Fields.Remove(name) Else Fields(name) = value
     End Sub
 
+    ''' <summary>The value the form would post, or the value of a disabled input.</summary>
     Public Function Field(ByVal id As String) As String
         Dim value As String = Nothing
-        Fields.TryGetValue(FullName(id), value)
-        Return value
+        If Fields.TryGetValue(FullName(id), value) Then Return value
+        Return Attr(Regex.Match(Html, "<input[^>]*name=""" & Regex.Escape(FullName(id)) & """[^>]*>").Value, "value")
     End Function
 
     ''' <summary>Posts the form back as a click of the button, or as the change of an AutoPostBack control.</summary>

@@ -21,6 +21,12 @@ Partial Public Class DeviceStatus
             txtCS.Text = Request.QueryString("s_CS")
             txtSubscriber.Text = Request.QueryString("s_Subscriber")
             txtDeviceID.Text = Request.QueryString("s_DeviceID")
+            ' Back from an edit control's Exit: the session's device is shown again.
+            If Request.QueryString("s_City") & Request.QueryString("s_CS") & Request.QueryString("s_Subscriber") & txtDeviceID.Text = "" Then
+                txtCity.Text = CStr(Session("s_City"))
+                txtCS.Text = CStr(Session("s_CS"))
+                txtSubscriber.Text = CStr(Session("s_Subscriber"))
+            End If
             If Request.QueryString("tabid") <> "" Then Tabs.SetSelectedTabByContainerId(Request.QueryString("tabid"))
 
             If txtDeviceID.Text <> "" Then
