@@ -66,4 +66,15 @@ Public Class DeviceStatusTests
         Assert.Contains("class=' SelectedTab ' href=javascript:tabSelect('Tabs','divStatus')", b.Html)
     End Sub
 
+    <Fact>
+    Public Sub IntroductionPageForgetsTheChosenDevice()
+        Dim b As Browser = SignedIn()
+        b.Get("DeviceStatus.aspx?s_DeviceID=1760000103")
+        b.Get("DeviceStatus.aspx")
+        Assert.Equal("1760000103", Label(b, "lblDeviceID"))
+        b.Get("Default.aspx")
+        b.Get("DeviceStatus.aspx")
+        Assert.DoesNotContain("id=""lblDeviceID""", b.Html)
+    End Sub
+
 End Class

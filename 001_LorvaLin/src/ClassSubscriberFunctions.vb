@@ -30,7 +30,7 @@ Public Class ClassSubscriberFunctions
             Throw New System.ArgumentNullException("Key_Sub", "GetReceiverInfo7810PC")
         End If
         If glbConnection Is Nothing Then
-            Throw New System.ArgumentNullException("Key_Sub", "GetReceiverInfo7810PC")
+            Throw New System.ArgumentNullException("glbConnection", "GetReceiverInfo7810PC")
         End If
         
         Try

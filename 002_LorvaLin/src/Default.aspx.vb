@@ -30,8 +30,14 @@ Partial Class _Default
         End If
     End Sub
 
+    ''' <summary>
+    ''' The device last chosen in Device Status, and where its edit controls return to, are
+    ''' forgotten on the introduction page.
+    ''' </summary>
     Private Sub Clear_Session()
-
+        For Each key As String In New String() {"s_City", "s_CS", "s_Subscriber", "s_DeviceID", "s_DeviceType", "s_SubscriberId", "LastPage", "DSTabid"}
+            Session.Remove(key)
+        Next
     End Sub
     Public Sub Say(ByVal Message As String)
         ' Keeps the text one JavaScript string literal, e.g. it's plus CRLF becomes it\'s\n.
