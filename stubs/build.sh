@@ -15,5 +15,5 @@ cat > "$BIN/LorvaLin.dll.config" <<CONF
 </configuration>
 CONF
 if [ -f "$STUBS/SqlServer/SqlServer.vbproj" ]; then
-  dotnet build "$STUBS/SqlServer/SqlServer.vbproj" -nologo -v q
+  dotnet build "$STUBS/SqlServer/SqlServer.vbproj" -nologo -v q -clp:ErrorsOnly
 fi
