@@ -16,7 +16,7 @@ mkdir -p "$RUN/nginx" "$RUN/registry"
 
 # Build: the four parts into site/ and site/bin/, and the stand-ins.
 dotnet build "$ROOT/002_LorvaLin/src/LorvaLin.vbproj" -nologo -v q -clp:ErrorsOnly
-[ -f "$ROOT/stubs/build.sh" ] && bash "$ROOT/stubs/build.sh"
+bash "$ROOT/stubs/build.sh"
 sed -i "s/Data Source=127.0.0.1,[0-9]*;/Data Source=127.0.0.1,$SQL_PORT;/" "$SITE/Web.config"
 
 # Enterprise mode lives in HKLM\SOFTWARE\HONEYWELL\7810PC; Mono keeps HKLM under MONO_REGISTRY_PATH.
@@ -29,9 +29,7 @@ fi
 export MONO_IOMAP=all
 
 # SQL Server stand-in, and the ODBC DSN PC7810 that points at it.
-if [ -f "$ROOT/stubs/start.sh" ]; then
-  . "$ROOT/stubs/start.sh"
-fi
+. "$ROOT/stubs/start.sh"
 
 # The site, hosted by mono-fastcgi-server4 behind nginx.
 nohup fastcgi-mono-server4 /applications=/TornezoDirect:"$SITE" /socket=tcp:127.0.0.1:$FCGI_PORT \

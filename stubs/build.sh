@@ -14,6 +14,4 @@ cat > "$BIN/LorvaLin.dll.config" <<CONF
   <dllmap dll="kernel32.dll" target="$BIN/7810PCLogin.dll" />
 </configuration>
 CONF
-if [ -f "$STUBS/SqlServer/SqlServer.vbproj" ]; then
-  dotnet build "$STUBS/SqlServer/SqlServer.vbproj" -nologo -v q -clp:ErrorsOnly
-fi
+dotnet build "$STUBS/SqlServer/SqlServer.vbproj" -nologo -v q -clp:ErrorsOnly
