@@ -35,9 +35,11 @@ Partial Class _Default
     ''' forgotten on the introduction page.
     ''' </summary>
     Private Sub Clear_Session()
-        For Each key As String In New String() {"s_City", "s_CS", "s_Subscriber", "s_DeviceID", "s_DeviceType", "s_SubscriberId", "LastPage", "DSTabid"}
+        For Each key As String In DeviceStatus.DeviceSessionKeys
             Session.Remove(key)
         Next
+        Session.Remove("LastPage")
+        Session.Remove("DSTabid")
     End Sub
     Public Sub Say(ByVal Message As String)
         ' Keeps the text one JavaScript string literal, e.g. it's plus CRLF becomes it\'s\n.

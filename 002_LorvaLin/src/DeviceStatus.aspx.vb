@@ -1,6 +1,9 @@
 Partial Public Class DeviceStatus
     Inherits System.Web.UI.Page
 
+    ''' <summary>The session keys of the device chosen here, which the edit controls read.</summary>
+    Public Shared ReadOnly DeviceSessionKeys As String() = {"s_City", "s_CS", "s_Subscriber", "s_DeviceID", "s_DeviceType", "s_SubscriberId"}
+
     ''' <summary>
     ''' The lookup runs here, on a request that carries the account or device ID in its query string,
     ''' so that the session keys are set before the edit controls' Load reads them.
@@ -57,7 +60,7 @@ Partial Public Class DeviceStatus
     ''' </summary>
     Private Sub ShowStatus(ByVal ByDeviceID As Boolean)
         Dim Status As TornezoStatus = Nothing
-        For Each key As String In New String() {"s_City", "s_CS", "s_Subscriber", "s_DeviceID", "s_DeviceType", "s_SubscriberId"}
+        For Each key As String In DeviceSessionKeys
             Session.Remove(key)
         Next
 
