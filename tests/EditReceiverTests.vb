@@ -14,11 +14,6 @@ Public Class EditReceiverTests
         Return Regex.Match(list, "selected=""selected"" value=""([^""]*)""").Groups(1).Value
     End Function
 
-    Private Shared Function NewLogLines(ByVal before As Integer) As String()
-        Dim lines As String() = LogLines()
-        Return lines.Skip(before).ToArray()
-    End Function
-
     <Fact>
     Public Sub FormShowsStoredConfigurationOrTheDefaults()
         Dim b As Browser = Receiver("0063")
@@ -43,7 +38,7 @@ Public Class EditReceiverTests
         Dim before As Integer = LogLines().Length
         b.Click("btnUpdate")
         Assert.Equal("Send Update command successfully queued up.  This may take up to 90 seconds.", b.Alert())
-        Dim lines As String() = NewLogLines(before)
+        Dim lines As String() = LogLines().Skip(before).ToArray()
         Assert.Contains(lines, Function(l) l.Contains("SaveFile SubscriberId=1 FileName=7810PC.ini FileType=ini") AndAlso l.Contains("\nANICSBAUD_=4800\n") AndAlso l.Contains("\nANIREPORTFORMAT_=2\n"))
         Assert.Contains(lines, Function(l) l.Contains("SessionRequest") AndAlso l.Contains(" SubId=1 MACAddress=1750000101 Action=6 "))
         b = Receiver("0063")
@@ -58,7 +53,7 @@ Public Class EditReceiverTests
         Dim before As Integer = LogLines().Length
         b.Click("btnUpdate")
         Assert.Equal("Update not performed, invalid parameters!", b.Alert())
-        Assert.Empty(NewLogLines(before))
+        Assert.Empty(LogLines().Skip(before))
     End Sub
 
     <Fact>
