@@ -7,7 +7,7 @@ nohup mono "$STUBS/SqlServer/bin/Debug/net48/SqlServerStandIn.exe" "$SQL_PORT" "
 echo $! > "$RUN/sqlserver.pid"
 cat > "$RUN/odbcinst.ini" <<INI
 [FreeTDS]
-Driver = /usr/lib/x86_64-linux-gnu/odbc/libtdsodbc.so
+Driver = $(dpkg -L tdsodbc | grep -m 1 '/libtdsodbc\.so$')
 INI
 cat > "$RUN/odbc.ini" <<INI
 [PC7810]
