@@ -69,7 +69,7 @@ Public Class QosTests
         Assert.Equal(New String() {
             "-85 -60 -70 13.8 12.5 N/A 2G",
             "0 -5 0 0.000 0.000 N/A 2G",
-            "-90 -75 -80 N/A N/A N/A 4G",
+            "-90 -75 -80 N/A N/A N/A 3G",
             "-95 -80 -85 N/A N/A N/A CDMA",
             "-92 -78 -81 N/A 12 N/A CDMA",
             "-100 -88 -90 N/A N/A 15 LTE",

@@ -68,6 +68,17 @@ Public Class EditReceiverTests
     End Sub
 
     <Fact>
+    Public Sub MonitorModeKeepsFailToManualOffWhenTheAutomationChanges()
+        Dim b As Browser = Receiver("0066")
+        Dim failToManual As String = "<input id=""EditReceiver1_chkFailToManual""(?=[^>]*checked=""checked"")(?=[^>]*disabled=""disabled"")"
+        Assert.Matches(failToManual, b.Html)
+        b.SetField("DropdownAuto", "1")
+        b.Click("DropdownAuto", False)
+        Assert.Equal("1", Selected(b, "DropdownAuto"))
+        Assert.Matches(failToManual, b.Html)
+    End Sub
+
+    <Fact>
     Public Sub SupervisorShowsNoRolesNetworkOrPlan()
         Dim b As Browser = Receiver("0064")
         Assert.Equal("7810PC Supervisor", Regex.Match(b.Html, "id=""lblDeviceType"">([^<]*)<").Groups(1).Value)

@@ -76,8 +76,10 @@ Public Class ValidateUserInputsTests
         Assert.Equal("Please re-enter City, Central Station and Subscriber Information", Message(Sub() v.IsValidCityCsAccount("18", "17", "063")))
         Assert.Equal("Please re-enter City Information (2 Decimal Digits)", Message(Sub() v.IsValidCityCsAccount("1A", "17", "0063")))
         Assert.Equal("Please re-enter Subscriber Information (4 Hexadecimal Digits)", Message(Sub() v.IsValidCityCsAccount("18", "17", "00G3")))
+        Assert.Equal("Please re-enter Central Station Information (2-3 Hexadecimal Digits)", Message(Sub() v.IsValidCityCsAccount("18", "1AG", "0063")))
         InEnterpriseMode(2, Sub()
                                 Assert.Equal(0, v.IsValidCityCsAccount("8012", "3456", "7890"))
+                                Assert.Equal("Please re-enter City Information (2 Decimal Digits)", Message(Sub() v.IsValidCityCsAccount("80AB", "3456", "7890")))
                                 Assert.Equal("Please re-enter City, Central Station and Subscriber Information", Message(Sub() v.IsValidCityCsAccount("18", "17", "0063")))
                             End Sub)
     End Sub

@@ -434,7 +434,7 @@ Public Class ClassQueryDeviceMessage
                     If (MessageType = QOS_TYPE_SIMPLE_2G Or MessageType = QOS_TYPE_DETAIL_2G) Then
                         dt.Rows(i).Item("QOSMessageTypeStr") = "2G"
                     ElseIf (MessageType = QOS_TYPE_SIMPLE_3G Or MessageType = QOS_TYPE_DETAIL_3G) Then
-                        dt.Rows(i).Item("QOSMessageTypeStr") = "4G"
+                        dt.Rows(i).Item("QOSMessageTypeStr") = "3G"
                     ElseIf (MessageType = QOS_TYPE_SIMPLE_CDMA Or MessageType = QOS_TYPE_DETAIL_CDMA) Then
                         dt.Rows(i).Item("QOSMessageTypeStr") = "CDMA"
                     ElseIf (MessageType = QOS_TYPE_SIMPLE_4GLTE Or MessageType = QOS_TYPE_DETAIL_4GLTE) Then

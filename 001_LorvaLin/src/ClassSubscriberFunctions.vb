@@ -81,7 +81,7 @@ Public Class ClassSubscriberFunctions
             ' carries only the message text, so the exception type and stack trace are lost.
             Err.Raise(vbObjectError + 44, Nothing, sMessage)
         Finally
-            If CN.State = ConnectionState.Open Then
+            If CN IsNot Nothing AndAlso CN.State = ConnectionState.Open Then
                 CN.Close()
             End If
             If CN IsNot Nothing Then
@@ -160,7 +160,7 @@ Public Class ClassSubscriberFunctions
         Catch ex As Exception
             Throw ex
         Finally
-            If (CN.State = ConnectionState.Open) Then CN.Close()
+            If (CN IsNot Nothing AndAlso CN.State = ConnectionState.Open) Then CN.Close()
             If (CN IsNot Nothing) Then
                 CN.Dispose()
             End If
@@ -326,7 +326,7 @@ Public Class ClassSubscriberFunctions
         Catch ex As Exception
             Throw ex
         Finally
-            If (CN.State = ConnectionState.Open) Then CN.Close()
+            If (CN IsNot Nothing AndAlso CN.State = ConnectionState.Open) Then CN.Close()
             If (CN IsNot Nothing) Then
                 CN.Dispose()
             End If
@@ -370,7 +370,7 @@ Public Class ClassSubscriberFunctions
             Catch ex As Exception
                 Throw ex
             Finally
-                If (CN.State = ConnectionState.Open) Then CN.Close()
+                If (CN IsNot Nothing AndAlso CN.State = ConnectionState.Open) Then CN.Close()
                 If (CN IsNot Nothing) Then
                     CN.Dispose()
                 End If
@@ -440,7 +440,7 @@ Public Class ClassSubscriberFunctions
         Catch ex As Exception
             Throw ex
         Finally
-            If (cn.State = ConnectionState.Open) Then cn.Close()
+            If (cn IsNot Nothing AndAlso cn.State = ConnectionState.Open) Then cn.Close()
             If (cn IsNot Nothing) Then
                 cn.Dispose()
             End If
@@ -525,6 +525,8 @@ Public Class ClassSubscriberFunctions
             cmd.CommandTimeout = 60
             cn.Open()
             dr = cmd.ExecuteReader()
+            ' The output value is set only once the reader is closed.
+            dr.Close()
 
             ' Index 2 is @FileData only because it is the third parameter added, after
             ' @SubscriberId and @FileName. Adding or reordering parameters above it changes which
@@ -548,7 +550,7 @@ Public Class ClassSubscriberFunctions
             Dim sMessage As String = ex.Message
             Err.Raise(vbObjectError + 44, Nothing, sMessage)
         Finally
-            If (cn.State = ConnectionState.Open) Then cn.Close()
+            If (cn IsNot Nothing AndAlso cn.State = ConnectionState.Open) Then cn.Close()
             If (cn IsNot Nothing) Then
                 cn.Dispose()
             End If

@@ -43,6 +43,7 @@ Public Class Encrypt
 		Finally
 			' clean up
 			If Not Provider Is Nothing Then
+				Provider.Clear()
 				Provider = Nothing
 			End If
 			If Not Stream Is Nothing Then
@@ -55,6 +56,7 @@ Public Class Encrypt
 			If Not EncryptStream Is Nothing Then
 				EncryptStream = Nothing
 			End If
+			If Not Decryptor Is Nothing Then Decryptor.Dispose()
 		End Try
 
 	End Function
@@ -98,6 +100,7 @@ Public Class Encrypt
 		Finally
 			' clean up
 			If Not Provider Is Nothing Then
+				Provider.Clear()
 				Provider = Nothing
 			End If
 			If Not Stream Is Nothing Then
@@ -110,6 +113,7 @@ Public Class Encrypt
 			If Not EncryptStream Is Nothing Then
 				EncryptStream = Nothing
 			End If
+			If Not Encryptor Is Nothing Then Encryptor.Dispose()
 		End Try
 
 	End Function

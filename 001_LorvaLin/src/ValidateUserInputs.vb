@@ -21,13 +21,12 @@ Public Class ValidateUserInputs
                     Err.Raise(&H80040009, , "Please re-enter City, Central Station and Subscriber Information")
                 End If
             End If
-            ' The patterns have no anchors, so each only needs a matching run somewhere in the
-            ' string. The lengths are bounded by the checks above, and ToUpper lets lowercase hex
-            ' through.
-            If Not System.Text.RegularExpressions.Regex.IsMatch(City, "[0-9]{2}") Then
+            ' City and CS are anchored, so every character must match; the lengths are bounded by
+            ' the checks above, and ToUpper lets lowercase hex through.
+            If Not System.Text.RegularExpressions.Regex.IsMatch(City, "^[0-9]{2,4}$") Then
                 Err.Raise(&H80040009, , "Please re-enter City Information (2 Decimal Digits)")
             End If
-            If Not System.Text.RegularExpressions.Regex.IsMatch(CS.ToUpper(), "[0-9A-F]{2,3}") Then
+            If Not System.Text.RegularExpressions.Regex.IsMatch(CS.ToUpper(), "^[0-9A-F]{2,4}$") Then
                 Err.Raise(&H80040009, , "Please re-enter Central Station Information (2-3 Hexadecimal Digits)")
             End If
             If Not System.Text.RegularExpressions.Regex.IsMatch(Subscriber.ToUpper(), "[0-9A-F]{4}") Then

@@ -205,26 +205,26 @@ Public Class TabPanel
                 If t.Link <> "" And Not t.Link Is Nothing Then
                     If TabSelected = i Then 'togle selected status
                         html &= "<a  class='SelectedTab' href= '" & t.Link & "' id=" & TabIdPrefix & t.ContainerId
-                        If Not IsHorizontal Then html &= " style='width=" & iPanelWidth.ToString() & ";' "
+                        If Not IsHorizontal Then html &= " style='width:" & iPanelWidth.ToString() & ";' "
                         html &= " >" & t.TabText & "</a>"
                         ' Only the selected tab's container is set visible here; containers of
                         ' other tabs keep whatever display style they already have.
                         ShowSelectedContainer(t.ContainerId, True)
                     Else
                         html &= "<a class='UnSelectedTab' href= '" & t.Link & "' id=" & TabIdPrefix & t.ContainerId
-                        If Not IsHorizontal Then html &= " style='width=" & iPanelWidth.ToString() & ";' "
+                        If Not IsHorizontal Then html &= " style='width:" & iPanelWidth.ToString() & ";' "
                         html &= " >" & t.TabText & "</a>"
                     End If
 
                 Else
                     If TabSelected = i Then
                         html &= "<a  class=' SelectedTab ' href=javascript:tabSelect('" & Me.ID & "','" & t.ContainerId & "') id=" & TabIdPrefix & t.ContainerId
-                        If Not IsHorizontal Then html &= " style='width=" & iPanelWidth.ToString() & ";' "
+                        If Not IsHorizontal Then html &= " style='width:" & iPanelWidth.ToString() & ";' "
                         html &= " >" & t.TabText & "</a>"
                         ShowSelectedContainer(t.ContainerId, True)
                     Else
                         html &= "<a  class=' UnSelectedTab ' href=javascript:tabSelect('" & Me.ID & "','" & t.ContainerId & "') id=" & TabIdPrefix & t.ContainerId
-                        If Not IsHorizontal Then html &= " style='width=" & iPanelWidth.ToString() & ";' "
+                        If Not IsHorizontal Then html &= " style='width:" & iPanelWidth.ToString() & ";' "
                         html &= " >" & t.TabText & "</a>"
                     End If
                 End If

@@ -6,14 +6,6 @@ Partial Public Class EditReceiver
     Inherits System.Web.UI.UserControl
 
     ''' <summary>
-    ''' Plain instance fields, so they hold only values set earlier in the same request; they are
-    ''' copied into the update object and are not shown on the form.
-    ''' </summary>
-    Private mKey_City As String
-    Private mKey_CS As String
-    Private mKey_Sub As String
-
-    ''' <summary>
     ''' Row indexes into ReceiverDetailsTable. Each must match its row's position in the table
     ''' markup, or the wrong section is hidden.
     ''' </summary>
@@ -66,11 +58,11 @@ Partial Public Class EditReceiver
 
         Me.TabId.Value = Request.QueryString.Item("tabid")
 
-        ' When DSTabid is set it replaces the query-string value; otherwise TabId is cleared.
+        ' When DSTabid is set it replaces the query-string value; otherwise that value stays.
         If Session("DSTabid") IsNot Nothing Then
             Me.TabId.Value = CType(Session.Item("DSTabid"), String)
         Else
-            Me.TabId.Value = ""
+            Me.TabId.Value = Request.QueryString.Item("tabid")
         End If
 
     End Sub
@@ -104,9 +96,10 @@ Partial Public Class EditReceiver
 
             If SubInfoToUse IsNot Nothing Then
                 'store off keys for passthrough function we do not display
-                mKey_City = SubInfoToUse.Key_City
-                mKey_CS = SubInfoToUse.Key_CS
-                mKey_Sub = SubInfoToUse.Key_Sub
+                ' Kept in the view state, so that an Update posted back later still has them.
+                ViewState("Key_City") = SubInfoToUse.Key_City
+                ViewState("Key_CS") = SubInfoToUse.Key_CS
+                ViewState("Key_Sub") = SubInfoToUse.Key_Sub
 
                 'Determine monitor mode from config file
                 If SubInfoToUse.Configuration.Monitor = 1 Then
@@ -114,6 +107,7 @@ Partial Public Class EditReceiver
                 Else
                     displayMonitor = 0
                 End If
+                ViewState("Monitor") = displayMonitor
 
                 ' Mode 2 hides the receiver and group row. The mode is read from the registry
                 ' again below for report format and VPN.
@@ -405,9 +399,9 @@ Partial Public Class EditReceiver
                 SubscriberInfo.MACAddress = CType(Session.Item("s_DeviceID"), String)
 
                 'store off keys for passthrough function we do not display
-                SubscriberInfo.Key_City = mKey_City
-                SubscriberInfo.Key_CS = mKey_CS
-                SubscriberInfo.Key_Sub = mKey_Sub
+                SubscriberInfo.Key_City = CType(ViewState("Key_City"), String)
+                SubscriberInfo.Key_CS = CType(ViewState("Key_CS"), String)
+                SubscriberInfo.Key_Sub = CType(ViewState("Key_Sub"), String)
 
                 ' CType to Double throws on a non-numeric subscriber id; the Catch reports it and
                 ' nothing is sent.
@@ -604,7 +598,7 @@ Partial Public Class EditReceiver
 
         If DropdownAuto.SelectedIndex = 2 Then ' Direct Connect
             DropDownBaudRate.Enabled = True  ' show baud rate
-            chkFailToManual.Enabled = True
+            chkFailToManual.Enabled = Not CBool(ViewState("Monitor"))  ' not if monitor
             chkSpecifyAutoIP.Enabled = False
 
         ElseIf DropdownAuto.SelectedIndex = 1 Then     ' Auto Connect
@@ -615,7 +609,7 @@ Partial Public Class EditReceiver
             ' The address box follows the checkbox and keeps its text.
             txtAutoIPIP.Enabled = chkSpecifyAutoIP.Checked
 
-            chkFailToManual.Enabled = True
+            chkFailToManual.Enabled = Not CBool(ViewState("Monitor"))  ' not if monitor
         End If
 
         'Associate drop Down option with label ID

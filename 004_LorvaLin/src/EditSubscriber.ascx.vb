@@ -39,12 +39,11 @@ Partial Public Class EditSubscriber
         End If
 
         TabId.Value = Request.QueryString("tabid")
-        ' The query-string value is always replaced: the field ends up holding DSTabid, or empty
-        ' when none is stored.
+        ' DSTabid, when stored, replaces the query-string value; otherwise that value stays.
         If Not (Session("DSTabid") Is Nothing) Then
             TabId.Value = CStr(Session("DSTabid"))
         Else
-            TabId.Value = ""
+            TabId.Value = Request.QueryString("tabid")
         End If
 
         ' The key filter only limits typing in the browser. btnUpdate_Click repeats the account
