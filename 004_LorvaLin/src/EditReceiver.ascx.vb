@@ -61,8 +61,6 @@ Partial Public Class EditReceiver
         ' When DSTabid is set it replaces the query-string value; otherwise that value stays.
         If Session("DSTabid") IsNot Nothing Then
             Me.TabId.Value = CType(Session.Item("DSTabid"), String)
-        Else
-            Me.TabId.Value = Request.QueryString.Item("tabid")
         End If
 
     End Sub

@@ -42,8 +42,6 @@ Partial Public Class EditSubscriber
         ' DSTabid, when stored, replaces the query-string value; otherwise that value stays.
         If Not (Session("DSTabid") Is Nothing) Then
             TabId.Value = CStr(Session("DSTabid"))
-        Else
-            TabId.Value = Request.QueryString("tabid")
         End If
 
         ' The key filter only limits typing in the browser. btnUpdate_Click repeats the account
