@@ -15,7 +15,7 @@ mkdir -p "$RUN/nginx" "$RUN/registry"
 [ -f "$RUN/site.pid" ] && "$ROOT/stop.sh"
 
 # Build: the four parts into site/ and site/bin/, and the stand-ins.
-dotnet build "$ROOT/002_LorvaLin/src/LorvaLin.vbproj" -nologo -v q -clp:ErrorsOnly
+dotnet build "$ROOT/LorvaLin.Pages/LorvaLin.Pages.vbproj" -nologo -v q -clp:ErrorsOnly
 bash "$ROOT/stubs/build.sh"
 sed -i "s/Data Source=127.0.0.1,[0-9]*;/Data Source=127.0.0.1,$SQL_PORT;/" "$SITE/Web.config"
 
