@@ -109,7 +109,7 @@ Partial Public Class EditReceiver
 
                 ' Mode 2 hides the receiver and group row. The mode is read from the registry
                 ' again below for report format and VPN.
-                If Common_Code.GetEnterpriseModeFromRegistry = 2 Then
+                If Common_Code.GetEnterpriseModeFromRegistry = Common_Code.ENT_TEN_DIGIT Then
                     ReceiverDetailsTable.Rows(RD_SUBGRP).Visible = False
 
                 Else
@@ -177,7 +177,7 @@ Partial Public Class EditReceiver
                 lblAutoIPPort.Enabled = txtAutoIPPort.Enabled
                 lblBaudRate.Enabled = DropDownBaudRate.Enabled
 
-                If Common_Code.GetEnterpriseModeFromRegistry = 2 Then 'HA Mode
+                If Common_Code.GetEnterpriseModeFromRegistry = Common_Code.ENT_TEN_DIGIT Then 'HA Mode
                     DropDownReportFormat.Enabled = False 'HA Mode on cannot change report format
                     ' In mode 2 the format is forced to 2 whatever is stored, and that is the
                     ' value an update sends.
@@ -196,7 +196,7 @@ Partial Public Class EditReceiver
                 End If
 
                 ' The VPN option appears only in mode 0.
-                If Common_Code.GetEnterpriseModeFromRegistry = 0 Then ' No HA
+                If Common_Code.GetEnterpriseModeFromRegistry = Common_Code.ENT_STANDARD Then ' No HA
                     chkVPN.Visible = True
 
                     If SubInfoToUse.Configuration.VPN = "1" Then

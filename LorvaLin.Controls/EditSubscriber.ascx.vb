@@ -46,7 +46,7 @@ Partial Public Class EditSubscriber
 
         ' The key filter only limits typing in the browser. btnUpdate_Click repeats the account
         ' check on the server.
-        If Common_Code.GetEnterpriseModeFromRegistry() = 2 Then
+        If Common_Code.GetEnterpriseModeFromRegistry() = Common_Code.ENT_TEN_DIGIT Then
             txtEditAccountNumber.Attributes.Add("onkeypress", "javascript:return CheckAccountInputTenDigit();")
         Else
             txtEditAccountNumber.Attributes.Add("onkeypress", "javascript:return CheckAccountInput();")
@@ -152,7 +152,7 @@ Partial Public Class EditSubscriber
             txtEditAccountNumber.Enabled = True
             txtEditAccountNumber.Text = ""
 
-            If Common_Code.GetEnterpriseModeFromRegistry() = 2 Then
+            If Common_Code.GetEnterpriseModeFromRegistry() = Common_Code.ENT_TEN_DIGIT Then
                 If Common_Code.CheckCityStringForTenDigit(CType(Session("s_City"), String)) Then
                     ' Ten digits only for enterprise mode 2 with a ten-digit city. The padding
                     ' label shows only in the mode 2, 4-digit case, matching the six-zero padding
@@ -199,7 +199,6 @@ Partial Public Class EditSubscriber
         Dim s_Request As String = ""
         Dim b_Flag As Boolean
         Dim i_Value As Integer
-        Dim i_Resume As Integer = 6
 
         Dim vsAREAcode As String = ""
         Dim vsSEQNUMBER As String
@@ -253,7 +252,7 @@ Partial Public Class EditSubscriber
             ' False.
             If b_Flag = True Then
 
-                i_Value = ClassSubscriberFunctions.UpdateSessionRequest(CType(Session("s_SubscriberID"), String), CType(Session("s_deviceID"), String), CType(Session("glbConnection"), String), i_Resume, s_Request)
+                i_Value = ClassSubscriberFunctions.UpdateSessionRequest(CType(Session("s_SubscriberID"), String), CType(Session("s_deviceID"), String), CType(Session("glbConnection"), String), Common_Code.PCSQUEUE_ACTION_CHANGESUBCONFIG, s_Request)
 
                 ' Only a return of 0 counts as queued.
                 If i_Value = 0 Then
@@ -288,7 +287,7 @@ Partial Public Class EditSubscriber
 
         Dim sAccount As String = txtEditAccountNumber.Text.Trim
         If sAccount <> "" Then
-            If Common_Code.GetEnterpriseModeFromRegistry() = 2 Then
+            If Common_Code.GetEnterpriseModeFromRegistry() = Common_Code.ENT_TEN_DIGIT Then
                 If Not Common_Code.CheckCityStringForTenDigit(CType(Session("s_City"), String)) Then
                     ' A 4-digit account under enterprise mode 2 is padded for validation only,
                     ' e.g. "1234" becomes "0000001234". The value sent later is read from the text

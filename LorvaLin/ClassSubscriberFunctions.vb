@@ -345,8 +345,9 @@ Public Class ClassSubscriberFunctions
     Public Shared Function SetSessionRequest(ByVal SubscriberId As Long, ByVal MacAddress As String, ByVal InAction As Short, ByVal InData As Short, ByVal CommandString As String, ByVal glbConnection As String) As Long
         Dim CMD As SqlCommand
         Dim CN As SqlConnection
-        ' Sets account status 3 through the same stored procedure as UpdateSubscriberStatus.
-        Dim AccountStatus As Short = 3
+        ' Sets the allow-substitute account status through the same stored procedure as
+        ' UpdateSubscriberStatus.
+        Dim AccountStatus As Short = Common_Code.ACCOUNT_STATUS_ALLOW_SUBSTITUTE
 
         Dim NoError As Integer = 0
 
@@ -433,7 +434,7 @@ Public Class ClassSubscriberFunctions
             ' no session is requested. Its failure propagates the same way, after the file is
             ' already saved.
             cmd.ExecuteNonQuery()
-            SessionType = 6
+            SessionType = Common_Code.PCSQUEUE_ACTION_CHANGESUBCONFIG
             SessionTypeString = ""
             UpdateSessionRequest(ObjSubscriberInfo.SubscriberID, ObjSubscriberInfo.MACAddress, glbConnection, SessionType, SessionTypeString)
 

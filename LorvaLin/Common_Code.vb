@@ -159,7 +159,7 @@ Public Module Common_Code
             If reg Is Nothing = False AndAlso reg.OpenSubKey(sKey) Is Nothing = False AndAlso reg.OpenSubKey(sKey).GetValue("ENTERPRISE_MODE_") Is Nothing = False Then
                 sMode = reg.OpenSubKey(sKey).GetValue("ENTERPRISE_MODE_")
                 If Int32.TryParse(sMode, iMode) Then
-                    If iMode < 0 Or iMode > 2 Then
+                    If iMode < ENT_STANDARD Or iMode > ENT_TEN_DIGIT Then
                         iMode = 0
                     End If
                 End If

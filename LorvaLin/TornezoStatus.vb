@@ -376,7 +376,7 @@ Public Class TornezoDeviceData : Implements IDisposable
 		Try
 			'Define DB Objects
 			objConnection = New SqlConnection(glbConnection)
-			If Common_Code.GetEnterpriseModeFromRegistry() = 2 Then
+			If Common_Code.GetEnterpriseModeFromRegistry() = Common_Code.ENT_TEN_DIGIT Then
 				objCmd = New SqlCommand("sp_GetDeviceRecordByAccount2TenDigit", objConnection)
 			Else
 				objCmd = New SqlCommand("sp_GetDeviceRecordByAccount2", objConnection)
@@ -465,7 +465,7 @@ Public Class TornezoDeviceData : Implements IDisposable
 			m_DeviceID = dr.Item("MACAddress").ToString().ToUpper()
 			m_StatusDetail = dr.Item("StatusDetail").ToString().ToUpper()
 			m_Subscriber = dr.Item("AccountNumber").ToString()
-			If Common_Code.GetEnterpriseModeFromRegistry() = 2 Then
+			If Common_Code.GetEnterpriseModeFromRegistry() = Common_Code.ENT_TEN_DIGIT Then
 				m_City = String.Format("{0:X4}", dr.Item("CityNumber"))
 				If Common_Code.CheckCityStringForTenDigit(m_City) Then
 					m_CS = String.Format("{0:X4}", dr.Item("CSNumber"))
