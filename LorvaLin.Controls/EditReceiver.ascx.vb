@@ -39,10 +39,6 @@ Partial Public Class EditReceiver
         'Put user code to initialize the page here
         Me.btnUpdate.Visible = True
 
-        Dim DeviceID As String
-
-        DeviceID = CType(Session.Item("s_deviceId"), String)
-
         If Not Page.IsPostBack Then
 
             ' Session items are Objects compared late-bound, so a missing key equals "" and skips

@@ -23,10 +23,6 @@ Partial Public Class EditSubscriber
 
         btnUpdate.Visible = True
 
-
-        Dim s_DeviceID As String
-        s_DeviceID = CType(Session("s_deviceId"), String)
-
         If Not (Page.IsPostBack) Then
 
             ' Missing session entries compare equal to "", so subscriber details load only when

@@ -112,8 +112,8 @@ Public Class ClassDatabaseTester
                 If dataReader.Read() Then
                     ' The first row must contain ScriptVersion and SetupVersion columns. A missing
                     ' column throws and is reported through the Catch.
-                    Dim ScriptVersion As String = CType(dataReader.Item("ScriptVersion").ToString, String)
-                    Dim SetupVersion As String = CType(dataReader.Item("SetupVersion").ToString, String)
+                    Dim ScriptVersion As String = dataReader.Item("ScriptVersion").ToString
+                    Dim SetupVersion As String = dataReader.Item("SetupVersion").ToString
                     returnVal = 1
                 End If
             End If
@@ -178,8 +178,8 @@ Public Class ClassDatabaseTester
                 Dim hasrows As Boolean = dataReader.HasRows
 
                 If dataReader.Read() Then
-                    Dim ScriptVersion As String = CType(dataReader.Item("ScriptVersion").ToString, String)
-                    Dim SetupVersion As String = CType(dataReader.Item("SetupVersion").ToString, String)
+                    Dim ScriptVersion As String = dataReader.Item("ScriptVersion").ToString
+                    Dim SetupVersion As String = dataReader.Item("SetupVersion").ToString
                     returnVal = 1
                 End If
             End If

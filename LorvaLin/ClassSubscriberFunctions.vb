@@ -122,7 +122,6 @@ Public Class ClassSubscriberFunctions
     ''' 0 on success; any database error is rethrown to the caller.
     ''' </summary>
     Public Shared Function UpdateSessionRequest(ByVal SubscriberID As String, ByVal MACaddress As String, ByVal glbConnection As String, ByVal command_type As Integer, ByVal SessionData As String) As Integer
-        Dim Action As Integer = command_type
         Dim CMD As SqlCommand
         Dim CN As SqlConnection
         Dim SessionRequestDateAndTime As DateTime = Now
@@ -145,7 +144,7 @@ Public Class ClassSubscriberFunctions
             CMD.Parameters.Add("@SessionID", SqlDbType.BigInt).Direction = ParameterDirection.Output
             CMD.Parameters.Add("@SubId", SubscriberID)
             CMD.Parameters.Add("@MACAddress", MACaddress)
-            CMD.Parameters.Add("@Action", Action)
+            CMD.Parameters.Add("@Action", command_type)
             CMD.Parameters.Add("@SessionData", SessionData)
             CMD.Parameters.Add("@SessionDataId", SessionDataId)
             CMD.Parameters.Add("@ExpirationType", NewExpirationType)
@@ -282,8 +281,6 @@ Public Class ClassSubscriberFunctions
                 SubCommandString &= "-,-,-"
             End If
 
-            Dim sTempString As String = SubCommandString & "\r\n"
-
             fRet = True
         End If
 
@@ -388,7 +385,6 @@ Public Class ClassSubscriberFunctions
         End If
 
     End Function
-    ' GetReceiverInfo7810PC
     Public Shared Function UpdateSubscriberInfo7810PC(ByVal ObjSubscriberInfo As ClassSubscriberInfo, ByVal glbConnection As String, ByVal DeviceType As String) As Integer
         Dim cmd As SqlCommand
         Dim cn As SqlConnection

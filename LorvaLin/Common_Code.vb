@@ -176,7 +176,7 @@ Public Module Common_Code
     ''' </summary>
     Public Function CheckCityStringForTenDigit(ByVal inCityString As String) As Boolean
         Dim MSB As Integer = &H8000
-        Dim outval As Object = False
+        Dim outval As Boolean = False
         Dim intval As Integer
 
         If Not inCityString = "" And Not inCityString Is Nothing Then
@@ -339,7 +339,7 @@ Public Module Common_Code
             If File.Exists(sDLLPath) Then
                 Dim ModuleHandle As IntPtr = NativeMethods.LoadLibrary(sDLLPath)
                 Dim ptr As IntPtr = NativeMethods.GetProcAddress(ModuleHandle, "_NewLogin")
-                If ptr = CType(0, IntPtr) Then
+                If ptr = IntPtr.Zero Then
                     rc = Err.LastDllError
                 End If
 
@@ -350,7 +350,7 @@ Public Module Common_Code
 
                 rc = dgNewLoginDynamic(NameSB, PasswordSB, userID, UserLevel)
 
-                Dim FreeResult As Boolean = NativeMethods.FreeLibrary(ModuleHandle)
+                NativeMethods.FreeLibrary(ModuleHandle)
             Else
                 rc = -99
             End If
@@ -368,7 +368,7 @@ Public Module Common_Code
             If File.Exists(sDLLPath) Then
                 Dim ModuleHandle As IntPtr = NativeMethods.LoadLibrary(sDLLPath)
                 Dim ptr As IntPtr = NativeMethods.GetProcAddress(ModuleHandle, "_DllFileTest")
-                If ptr = CType(0, IntPtr) Then
+                If ptr = IntPtr.Zero Then
                     rc = Err.LastDllError
                 End If
 
@@ -377,7 +377,7 @@ Public Module Common_Code
 
                 rc = dgNewLoginDynamic(TestValue)
 
-                Dim FreeResult As Boolean = NativeMethods.FreeLibrary(ModuleHandle)
+                NativeMethods.FreeLibrary(ModuleHandle)
             End If
         Catch ex As Exception
             Throw ex
@@ -429,9 +429,6 @@ Public Module Common_Code
     ''' leading space Str adds for positive numbers.
     ''' </summary>
     Public Function Authorization(ByVal strAuth As String, ByVal strcompare As Integer) As Boolean
-        Dim i As Integer
-        i = InStr(strAuth, "," + Trim(Str(strcompare)) + ",")
-
         If InStr(strAuth, "," + Trim(Str(strcompare)) + ",") > 0 And Len(strAuth) > 0 Then
             Authorization = True
         Else

@@ -743,8 +743,7 @@ Public Class TornezoStatus : Implements IDisposable
 
 			'verify the valid input
 			ValidateClass = New ValidateUserInputs
-			Dim result As Integer
-			result = ValidateClass.IsValidCityCsAccount(City, CS, Subscriber)
+			ValidateClass.IsValidCityCsAccount(City, CS, Subscriber)
 
 			ObjTornezoData = New TornezoDeviceData(City, CS, Subscriber, glbConnection)
 
@@ -763,8 +762,7 @@ Public Class TornezoStatus : Implements IDisposable
 
 			'verify the valid input
 			ValidateClass = New ValidateUserInputs
-			Dim result As Integer
-			result = ValidateClass.IsValidManMinMac(DeviceID)
+			ValidateClass.IsValidManMinMac(DeviceID)
 
 			ObjTornezoData = New TornezoDeviceData(DeviceID, glbConnection)
 
