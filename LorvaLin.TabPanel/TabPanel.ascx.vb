@@ -105,7 +105,7 @@ Public Class TabPanel
     ''' later, can show them again when "Show All" is chosen; reversing the order would hide them
     ''' after every render.
     ''' </summary>
-    Private Sub Page_Render(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.PreRender
+    Private Sub Page_PreRender(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.PreRender
         HideAdditionalItems()
         ' The hidden field carries the container id posted back from the page, so it overrides any
         ' TabSelected set in code earlier in the request; with the property false, tab 0 is shown

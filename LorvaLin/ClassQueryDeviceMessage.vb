@@ -305,7 +305,6 @@ Public Class ClassQueryDeviceMessage
     ''' </summary>
     Private Shared Sub AdjustQOSData(ByRef dstMessage As DataSet)
 
-        Dim Status As String
         Dim MessageType, MinSigStrength, MaxSigStrength, ReceiverLevel, SignalQualityLevel As Integer
         Dim temp_MinSigStrength, temp_MaxSigStrength, temp_ReceiverLevel, temp_SignalQualityLevel As Integer
         Dim i As Integer
@@ -315,7 +314,7 @@ Public Class ClassQueryDeviceMessage
         Dim dt As DataTable
 
         If (dstMessage Is Nothing) Then
-            Throw New ArgumentNullException("dstMessage", "GetAllPC7810Alarms")
+            Throw New ArgumentNullException("dstMessage", "AdjustQOSData")
         End If
 
         If dstMessage IsNot Nothing Then
@@ -411,16 +410,16 @@ Public Class ClassQueryDeviceMessage
                     ' For CDMA types a battery reading of 4294967295 means no value and shows
                     ' as "N/A". This test must stay ahead of the general 2G/CDMA branch, or
                     ' that sentinel would be divided by 1000 and shown as a voltage.
-                    LineVoltage = dt.Rows(i).Item("BatteryVoltage")
+                    BatteryVoltage = dt.Rows(i).Item("BatteryVoltage")
                     'For CDMA 4294967295
-                    If ((MessageType = QOS_TYPE_SIMPLE_CDMA Or MessageType = QOS_TYPE_DETAIL_CDMA) And LineVoltage = CDec(&HFFFFFFFFUI)) Then
+                    If ((MessageType = QOS_TYPE_SIMPLE_CDMA Or MessageType = QOS_TYPE_DETAIL_CDMA) And BatteryVoltage = CDec(&HFFFFFFFFUI)) Then
                         dt.Rows(i).Item("BatteryVoltageDec") = "N/A"
 
                     ElseIf (MessageType = QOS_TYPE_SIMPLE_2G Or MessageType = QOS_TYPE_DETAIL_2G Or MessageType = QOS_TYPE_SIMPLE_CDMA Or MessageType = QOS_TYPE_DETAIL_CDMA) Then
                         ' For 2G and CDMA types the battery reading is divided by 1000, so
                         ' 12500 shows as 12.5, and zero shows as "0.000".
-                        If LineVoltage <> 0 Then
-                            convBatteryVoltage = LineVoltage / 1000
+                        If BatteryVoltage <> 0 Then
+                            convBatteryVoltage = BatteryVoltage / 1000
                             dt.Rows(i).Item("BatteryVoltageDec") = convBatteryVoltage
                         Else
                             dt.Rows(i).Item("BatteryVoltageDec") = "0.000"
@@ -457,7 +456,6 @@ Public Class ClassQueryDeviceMessage
                         dt.Rows(i).Item("QOSMessageTypeStr") = "N/A"
                     End If
                 Catch ex As Exception
-                    Status = ex.Message
                     dt.Rows(i).Item("MinSigStrength") = -1
                     dt.Rows(i).Item("MaxSigStrength") = -1
                     dt.Rows(i).Item("ReceiverLevel") = -1
