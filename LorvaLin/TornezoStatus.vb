@@ -337,7 +337,7 @@ Public Class TornezoDeviceData : Implements IDisposable
 			End If
 		Catch x As Exception
 			Dim str_ex As String = x.Message
-			Err.Raise(-2147221460, , str_ex)
+			Err.Raise(vbObjectError + 44, , str_ex)
 		Finally
 			'dispose all objects
 			If Not objConnection Is Nothing AndAlso objConnection.State = ConnectionState.Open Then
@@ -396,7 +396,7 @@ Public Class TornezoDeviceData : Implements IDisposable
 			End If
 		Catch x As Exception
 			str_ex = x.Message
-			Err.Raise(-2147221460, , str_ex)
+			Err.Raise(vbObjectError + 44, , str_ex)
 		Finally
 			'dispose all objects
 			If Not objConnection Is Nothing AndAlso objConnection.State = ConnectionState.Open Then
