@@ -38,7 +38,7 @@ Public Class ClassSubscriberFunctions
             strAcct = Key_City & "-" & Key_CS & "-" & Key_Sub
             CN = New SqlConnection(glbConnection)
             ' use 7810 stored procedure
-            If (Common_Code.GetEnterpriseModeFromRegistry() = Common_Code.EnterpriseMode.EnterpriseMode_Integra7810Plus) Then
+            If (Common_Code.GetEnterpriseModeFromRegistry() = Common_Code.ENT_TEN_DIGIT) Then
                 CMD = New SqlCommand("sp_GetDeviceRecordByAccount2TenDigit", CN)
             Else
                 CMD = New SqlCommand("sp_GetDeviceRecordByAccount2", CN)

@@ -21,9 +21,6 @@ Public Module Common_Code
     ''' Mode 2 is the highest value GetEnterpriseModeFromRegistry returns.
     ''' </summary>
     Public Const ENT_TEN_DIGIT As Integer = 2
-    Public Enum EnterpriseMode
-        EnterpriseMode_Integra7810Plus = 2
-    End Enum
     Public Const PCSQUEUE_ACTION_FORCETESTALARM As Integer = 4
     Public Const PCSQUEUE_ACTION_CHANGESUBCONFIG As Integer = 6
 
